@@ -38,8 +38,7 @@ Namespace ASP
         End Property
 
         Private Function BuildDocumentStart() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf & vbCrLf & "<!DOCTYPE html>" & vbCrLf & vbCrLf & "<html xmlns=""http://www.w3.org/1999/xhtml"">" & vbCrLf)
-            Return literal
+            Return New LiteralControl(vbCrLf & vbCrLf & "<!DOCTYPE html>" & vbCrLf & vbCrLf & "<html xmlns=""http://www.w3.org/1999/xhtml"">" & vbCrLf)
         End Function
 
         Private Function BuildStylesheetLink() As HtmlLink
@@ -65,15 +64,13 @@ Namespace ASP
         ''' not the application root.
         ''' </summary>
         Private Function BuildScriptsLiteral() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf &
+            Return New LiteralControl(vbCrLf &
                 "<script type=""text/javascript"" src=""/App_JScript/jquery-3.4.1.min.js""></script>" & vbCrLf &
                 "<script type=""text/javascript"" src=""/App_JScript/cs_library-8806.min.js""></script>" & vbCrLf)
-            Return literal
         End Function
 
         Private Function BuildTitle() As HtmlTitle
-            Dim title As New HtmlTitle()
-            Return title
+            Return New HtmlTitle()
         End Function
 
         Private Function BuildLitHead() As Literal
@@ -86,7 +83,7 @@ Namespace ASP
         End Function
 
         Private Function BuildGatewayScriptLiteral() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf &
+            Return New LiteralControl(vbCrLf &
                 "    <script type=""text/javascript"">" & vbCrLf &
                 vbCrLf &
                 "    function DownloadGatewayInstaller() {" & vbCrLf &
@@ -99,7 +96,6 @@ Namespace ASP
                 "    }" & vbCrLf &
                 "            " & vbCrLf &
                 "</script> " & vbCrLf)
-            Return literal
         End Function
 
         Private Function BuildCodeBlock() As Telerik.Web.UI.RadCodeBlock
@@ -126,13 +122,11 @@ Namespace ASP
         End Function
 
         Private Function BuildBodyStartLiteral() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf & "<body>" & vbCrLf & "    ")
-            Return literal
+            Return New LiteralControl(vbCrLf & "<body>" & vbCrLf & "    ")
         End Function
 
         Private Function BuildFormStartLiteral() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf & "     ")
-            Return literal
+            Return New LiteralControl(vbCrLf & "     ")
         End Function
 
         Private Function BuildRadScriptManager1() As Telerik.Web.UI.RadScriptManager
@@ -149,21 +143,19 @@ Namespace ASP
         ''' Opens outerPageContainer. Only BuildOuterContainerEndLiteral closes it.
         ''' </summary>
         Private Function BuildOuterContainerLiteral() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf & vbCrLf &
+            Return New LiteralControl(vbCrLf & vbCrLf &
                 "     <div id=""outerPageContainer"" class=""outerPageContainer"">" & vbCrLf &
                 "        ")
-            Return literal
         End Function
 
         ''' <summary>
         ''' Leaves the title div open so that Image2 renders inside it.
         ''' </summary>
         Private Function BuildInnerContainerLiteral() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf &
+            Return New LiteralControl(vbCrLf &
                 "        <div id=""innerPageContainer"" class=""innerPageContainer"" style=""overflow: visible;"">" & vbCrLf &
                 "            <div id=""paddingContainer"" class=""paddingContainer"">" & vbCrLf &
                 "         <div class=""title"">")
-            Return literal
         End Function
 
         Private Function BuildImage2() As Image
@@ -179,7 +171,7 @@ Namespace ASP
         End Function
 
         Private Function BuildDescriptionLiteral() As LiteralControl
-            Dim literal As New LiteralControl("&nbsp;Install Browser Based Remote Session Launcher Gateway</div> " & vbCrLf &
+            Return New LiteralControl("&nbsp;Install Browser Based Remote Session Launcher Gateway</div> " & vbCrLf &
                 "    <div class=""line"" style=""width: 480px;""></div>  " & vbCrLf &
                 "        By default, the Browser Based Remote Session Launcher Gateway does not need to be installed separately, as it comes standard with your Passwordstate install." & vbCrLf &
                 "        <br /><br />" & vbCrLf &
@@ -192,12 +184,10 @@ Namespace ASP
                 vbCrLf &
                 "        <br /><br />" & vbCrLf &
                 "        ")
-            Return literal
         End Function
 
         Private Function BuildInstallGatewayLabel() As LiteralControl
-            Dim literal As New LiteralControl("<img src=""/images/black-help-16.png"" alt="""" style=""vertical-align: text-bottom; padding-right: 8px; padding-top: 4px; border-style: none;"" />Install and Configure Gateway Documenation")
-            Return literal
+            Return New LiteralControl("<img src=""/images/black-help-16.png"" alt="""" style=""vertical-align: text-bottom; padding-right: 8px; padding-top: 4px; border-style: none;"" />Install and Configure Gateway Documenation")
         End Function
 
         Private Function BuildInstallGateway() As LinkButton
@@ -218,13 +208,12 @@ Namespace ASP
         End Function
 
         Private Function BuildPanelEndLiteral() As LiteralControl
-            Dim literal As New LiteralControl("       " & vbCrLf &
+            Return New LiteralControl("       " & vbCrLf &
                 "        <br /><br /><br /> " & vbCrLf &
                 "    " & vbCrLf &
                 "    </div>" & vbCrLf &
                 "            </div>" & vbCrLf &
                 "    ")
-            Return literal
         End Function
 
         Private Function BuildMainPanel() As Telerik.Web.UI.RadAjaxPanel
@@ -249,8 +238,7 @@ Namespace ASP
         End Function
 
         Private Function BuildOuterContainerEndLiteral() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf & "    </div>" & vbCrLf & vbCrLf & "    " & vbCrLf & "    ")
-            Return literal
+            Return New LiteralControl(vbCrLf & "    </div>" & vbCrLf & vbCrLf & "    " & vbCrLf & "    ")
         End Function
 
         Private Function BuildForm1() As HtmlForm
@@ -267,8 +255,7 @@ Namespace ASP
         End Function
 
         Private Function BuildDocumentEnd() As LiteralControl
-            Dim literal As New LiteralControl(vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf)
-            Return literal
+            Return New LiteralControl(vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf)
         End Function
 
         Private Sub BuildControlTree(ByVal ctrl As admin_remotesessions_installgateway_aspx)
