@@ -135,7 +135,7 @@ Namespace ASP
             scriptManager.ID = "RadScriptManager1"
             ' The value is in seconds, so asynchronous postbacks from the panel may run for up to
             ' one hour.
-            CType(scriptManager, ScriptManager).AsyncPostBackTimeout = 3600
+            scriptManager.AsyncPostBackTimeout = 3600
             Return scriptManager
         End Function
 
@@ -221,9 +221,9 @@ Namespace ASP
             MainPanel = panel
             panel.ApplyStyleSheetSkin(Me)
             panel.ID = "MainPanel"
-            CType(panel, WebControl).Width = New Unit(100.0R, UnitType.Percentage)
-            CType(panel, WebControl).Height = New Unit(100.0R, UnitType.Percentage)
-            CType(panel, WebControl).CssClass = "mainPanel"
+            panel.Width = New Unit(100.0R, UnitType.Percentage)
+            panel.Height = New Unit(100.0R, UnitType.Percentage)
+            panel.CssClass = "mainPanel"
             ' Children render in the order they are added. The inner literal opens three divs. The
             ' description literal closes the title div, and the panel end literal closes the
             ' padding and inner divs. Keep these literals paired when reordering or removing any
