@@ -12,7 +12,7 @@ Namespace ASP
         ''' built on the first construction and reused after that.
         ''' </summary>
         Private Shared initialized As Boolean
-        Private Shared fileDependencies As Object
+        Private Shared wrappedFileDependencies As Object
 
         Public Sub New()
             Me.AppRelativeVirtualPath = "~/admin/remotesessions/installgateway.aspx"
@@ -20,7 +20,7 @@ Namespace ASP
                 Dim dependencies(1) As String
                 dependencies(0) = "~/admin/remotesessions/installgateway.aspx"
                 dependencies(1) = "~/admin/remotesessions/installgateway.aspx.vb"
-                fileDependencies = GetWrappedFileDependencies(dependencies)
+                wrappedFileDependencies = GetWrappedFileDependencies(dependencies)
                 initialized = True
             End If
             ' The value is in seconds: 30,000,000 s is about 347 days.
@@ -278,7 +278,7 @@ Namespace ASP
         Protected Overrides Sub FrameworkInitialize()
             MyBase.FrameworkInitialize()
             BuildControlTree(Me)
-            AddWrappedFileDependencies(fileDependencies)
+            AddWrappedFileDependencies(wrappedFileDependencies)
             ' From here on, reading form, query string or cookie values raises an error if they
             ' hold markup-like input.
             Request.ValidateInput()
